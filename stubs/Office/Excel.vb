@@ -28,6 +28,9 @@ Namespace Microsoft.Office.Interop.Excel
             Return runningApplication
         End Function
 
+        Public ReadOnly Property Name As String = "Microsoft Excel"
+        Public ReadOnly Property CommandBars As New Microsoft.Office.Core.CommandBars
+
         Public ReadOnly Property ActiveSheet As Worksheet
             Get
                 Return sheet

@@ -28,6 +28,9 @@ Namespace Microsoft.Office.Interop.PowerPoint
             Return runningApplication
         End Function
 
+        Public ReadOnly Property Name As String = "Microsoft PowerPoint"
+        Public ReadOnly Property CommandBars As New Microsoft.Office.Core.CommandBars
+
         Public ReadOnly Property ActivePresentation As Presentation
             Get
                 Return presentation

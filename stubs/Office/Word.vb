@@ -34,6 +34,9 @@ Namespace Microsoft.Office.Interop.Word
             Return runningApplication
         End Function
 
+        Public ReadOnly Property Name As String = "Microsoft Word"
+        Public ReadOnly Property CommandBars As New Microsoft.Office.Core.CommandBars
+
         Public ReadOnly Property ActiveDocument As Document
             Get
                 Return document
