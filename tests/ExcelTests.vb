@@ -5,39 +5,17 @@ Imports Microsoft.Office.Interop
 ''' after the ones it handles, since the walk ends the process after the last.
 ''' </summary>
 Public Class ExcelTests
-    Implements IDisposable
+    Inherits DocumentTests
 
     ' A1 (all known) and A2 (a number) are skipped; B1 holds two unknown words, B2 and each text
     ' box one.
     Private Const Sheet As String = "$A$1" & vbTab & "ខ្ញុំទៅសាលារៀន" & vbLf & "$B$1" & vbTab & "ខ្ញំុទៅខ្ញំុ" & vbLf &
         "$A$2" & vbTab & "123" & vbLf & "$B$2" & vbTab & "ក្សយ" & vbLf &
         "TextBox 1" & vbTab & "សួស្តី ខ្ញំុ" & vbLf & "TextBox 2" & vbTab & "ក្សយ" & vbLf
-    Private ReadOnly path As String = IO.Path.GetTempFileName()
-    Private form As Form
 
     Public Sub New()
-        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
-        IO.File.WriteAllText(path, Sheet)
-        Environment.SetEnvironmentVariable("EXCEL_WORKBOOK", path)
+        MyBase.New("EXCEL_WORKBOOK", Sheet, "Excelspellchecker")
     End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        form.Dispose()
-        Environment.SetEnvironmentVariable("EXCEL_WORKBOOK", Nothing)
-        IO.File.Delete(path)
-    End Sub
-
-    Private Function Start() As List(Of String)
-        Dim boxes As List(Of String) = Nothing
-        form = Ui.Open("Excelspellchecker", boxes)
-        Return boxes
-    End Function
-
-    Private ReadOnly Property Sentence As RichTextBox
-        Get
-            Return Ui.Find(Of RichTextBox)(form, "rtbSentence")
-        End Get
-    End Property
 
     ''' <summary>
     ''' The address of the selected cell or the name of the selected shape.

@@ -6,7 +6,7 @@ Imports Microsoft.Office.Interop
 ''' process after the last.
 ''' </summary>
 Public Class PowerPointTests
-    Implements IDisposable
+    Inherits DocumentTests
 
     ' Slide 1's title is all known; its text box holds two unknown words, its table two cells with
     ' one each. Slide 2's title and text box, which share slide 1's names, hold one each.
@@ -18,32 +18,10 @@ Public Class PowerPointTests
         "1" & vbTab & "Table 3" & vbTab & "2" & vbTab & "2" & vbTab & "ខ្ញំុ",
         "2" & vbTab & "Title 1" & vbTab & "ក្សយ",
         "2" & vbTab & "TextBox 2" & vbTab & "សួស្តី ខ្ញំុ"}
-    Private ReadOnly path As String = IO.Path.GetTempFileName()
-    Private form As Form
 
     Public Sub New()
-        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
-        IO.File.WriteAllLines(path, Lines)
-        Environment.SetEnvironmentVariable("POWERPOINT_PRESENTATION", path)
+        MyBase.New("POWERPOINT_PRESENTATION", String.Join(vbLf, Lines) & vbLf, "PowerPointspellchecker")
     End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        form.Dispose()
-        Environment.SetEnvironmentVariable("POWERPOINT_PRESENTATION", Nothing)
-        IO.File.Delete(path)
-    End Sub
-
-    Private Function Start() As List(Of String)
-        Dim boxes As List(Of String) = Nothing
-        form = Ui.Open("PowerPointspellchecker", boxes)
-        Return boxes
-    End Function
-
-    Private ReadOnly Property Sentence As RichTextBox
-        Get
-            Return Ui.Find(Of RichTextBox)(form, "rtbSentence")
-        End Get
-    End Property
 
     ''' <summary>
     ''' The selected slide's number and shape's name, as "2 Title 1".

@@ -3,37 +3,19 @@
 ''' an unknown word after the ones it handles, since the walk ends the process after the last.
 ''' </summary>
 Public Class WordTests
-    Implements IDisposable
+    Inherits DocumentTests
 
     ' "១២ " is skipped (not a letter); "ខ្ញំុទៅខ្ញំុ " holds two unknown words, "ក្សយ" one.
     Private Const Document As String = "១២ ខ្ញំុទៅខ្ញំុ ក្សយ" & vbLf & "សួស្តី ខ្ញំុ" & vbLf
-    Private ReadOnly path As String = IO.Path.GetTempFileName()
-    Private form As Form
 
     Public Sub New()
-        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
-        IO.File.WriteAllText(path, Document)
-        Environment.SetEnvironmentVariable("WORD_DOCUMENT", path)
+        MyBase.New("WORD_DOCUMENT", Document, "Wordspellchecker", "SelvaLin.khSpellCheck")
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
-        form.Dispose()
-        Environment.SetEnvironmentVariable("WORD_DOCUMENT", Nothing)
+    Public Overrides Sub Dispose()
+        MyBase.Dispose()
         Environment.SetEnvironmentVariable("WORD_SELECTION", Nothing)
-        IO.File.Delete(path)
     End Sub
-
-    Private Function Start() As List(Of String)
-        Dim boxes As List(Of String) = Nothing
-        form = Ui.Open("Wordspellchecker", boxes, "SelvaLin.khSpellCheck")
-        Return boxes
-    End Function
-
-    Private ReadOnly Property Sentence As RichTextBox
-        Get
-            Return Ui.Find(Of RichTextBox)(form, "rtbSentence")
-        End Get
-    End Property
 
     Private Function FirstLine() As String
         Return IO.File.ReadAllLines(path)(0)

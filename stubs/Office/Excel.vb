@@ -192,7 +192,7 @@ Namespace Microsoft.Office.Interop.Excel
 
         Public ReadOnly Property TextFrame As TextFrame
             Get
-                Return New TextFrame(sheet, Name)
+                Return New TextFrame(New Characters(sheet, Name))
             End Get
         End Property
 
@@ -202,19 +202,17 @@ Namespace Microsoft.Office.Interop.Excel
     End Class
 
     Public Class TextFrame
-        Private ReadOnly sheet As Worksheet
-        Private ReadOnly name As String
+        Private ReadOnly text As Characters
 
-        Friend Sub New(ByVal sheet As Worksheet, ByVal name As String)
-            Me.sheet = sheet
-            Me.name = name
+        Friend Sub New(ByVal text As Characters)
+            Me.text = text
         End Sub
 
         ''' <summary>
         ''' The shape's whole text.
         ''' </summary>
         Public Function Characters(Optional ByVal Start As Object = Nothing, Optional ByVal Length As Object = Nothing) As Characters
-            Return New Characters(sheet, name)
+            Return text
         End Function
     End Class
 
