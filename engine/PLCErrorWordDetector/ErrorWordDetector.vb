@@ -58,17 +58,18 @@ Namespace PLCErrorWordDetector
         ''' </summary>
         Public Function getBestSegmentations(ByVal text As String, ByVal dictionary As KhDictionary, Optional ByVal algorithm As SegmentationAlgorithm? = Nothing) As Collection
             Dim words As WordList = dicts.khDictionary.ListOf(dictionary)
+            Dim cut As SegmentationAlgorithm = If(algorithm, Me.algorithm)
             Dim segments As New Collection
             Dim clusters As New List(Of String)
             For Each piece As Piece In Segmenter.Split(text)
                 If piece.Kind Is Nothing Then
                     clusters.Add(piece.Text)
                 Else
-                    AddWords(segments, clusters, words, If(algorithm, Me.algorithm))
+                    AddWords(segments, clusters, words, cut)
                     segments.Add(New SegWord With {.Word = piece.Text, .state = True, .tag = piece.Kind})
                 End If
             Next
-            AddWords(segments, clusters, words, If(algorithm, Me.algorithm))
+            AddWords(segments, clusters, words, cut)
             Return segments
         End Function
 
@@ -138,11 +139,11 @@ Namespace PLCErrorWordDetector
         End Function
 
         Public Function existCEInChounnat(ByVal ce As String) As Boolean
-            Return chounnat.WordsOf(ce) IsNot Nothing
+            Return chounnat.HasKey(ce)
         End Function
 
         Public Function existCEInChAndRoyal(ByVal ce As String) As Boolean
-            Return chAndRoyal.WordsOf(ce) IsNot Nothing
+            Return chAndRoyal.HasKey(ce)
         End Function
     End Class
 
@@ -175,6 +176,10 @@ Namespace PLCErrorWordDetector
 
         Friend Function Contains(ByVal word As String) As Boolean
             Return words.Contains(word)
+        End Function
+
+        Friend Function HasKey(ByVal ce As String) As Boolean
+            Return ce IsNot Nothing AndAlso byKey.ContainsKey(ce)
         End Function
 
         ''' <summary>

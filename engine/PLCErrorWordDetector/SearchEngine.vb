@@ -115,24 +115,26 @@ Namespace PLCSearchEngine
 
             ' Best cut of the clusters from i on, when the cluster before i was unknown (p = 1) or
             ' not (p = 0): unknown clusters first, then words, where unknown clusters side by side
-            ' count as one word.
+            ' count as one word. The best word at i is the same for both; among equals the longer.
             Dim unknowns(n, 1), words(n, 1), choice(n, 1) As Integer
             For i As Integer = n - 1 To 0 Step -1
+                Dim word As Integer = 0
+                Dim text As String = ""
+                For j As Integer = i + 1 To n
+                    text &= clusters(j - 1)
+                    If text.Length > longest Then Exit For
+                    If isWord(text) AndAlso (word = 0 OrElse unknowns(j, 0) < unknowns(i + word, 0) OrElse
+                            (unknowns(j, 0) = unknowns(i + word, 0) AndAlso words(j, 0) <= words(i + word, 0))) Then word = j - i
+                Next
                 For p As Integer = 0 To 1
                     unknowns(i, p) = unknowns(i + 1, 1) + 1
                     words(i, p) = words(i + 1, 1) + 1 - p
-                    choice(i, p) = 0
-                    Dim text As String = ""
-                    For j As Integer = i + 1 To n
-                        text &= clusters(j - 1)
-                        If text.Length > longest Then Exit For
-                        If isWord(text) AndAlso (unknowns(j, 0) < unknowns(i, p) OrElse
-                                (unknowns(j, 0) = unknowns(i, p) AndAlso words(j, 0) + 1 <= words(i, p))) Then
-                            unknowns(i, p) = unknowns(j, 0)
-                            words(i, p) = words(j, 0) + 1
-                            choice(i, p) = j - i
-                        End If
-                    Next
+                    If word > 0 AndAlso (unknowns(i + word, 0) < unknowns(i, p) OrElse
+                            (unknowns(i + word, 0) = unknowns(i, p) AndAlso words(i + word, 0) + 1 <= words(i, p))) Then
+                        unknowns(i, p) = unknowns(i + word, 0)
+                        words(i, p) = words(i + word, 0) + 1
+                        choice(i, p) = word
+                    End If
                 Next
             Next
             Dim k As Integer = 0
