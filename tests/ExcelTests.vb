@@ -7,10 +7,10 @@ Imports Microsoft.Office.Interop
 Public Class ExcelTests
     Inherits DocumentTests
 
-    ' A1 (all known) and A2 (a number) are skipped; B1 holds two unknown words, B2 and each text
-    ' box one.
+    ' A1 and A3 (all known), A2 (a number) and the blank B3 are skipped; B1 holds two unknown words,
+    ' B2 and each text box one.
     Private Const Sheet As String = "$A$1" & vbTab & "ខ្ញុំទៅសាលារៀន" & vbLf & "$B$1" & vbTab & "ខ្ញំុទៅខ្ញំុ" & vbLf &
-        "$A$2" & vbTab & "123" & vbLf & "$B$2" & vbTab & "ក្សយ" & vbLf &
+        "$A$2" & vbTab & "123" & vbLf & "$B$2" & vbTab & "ក្សយ" & vbLf & "$A$3" & vbTab & "ទៅ" & vbLf &
         "TextBox 1" & vbTab & "សួស្តី ខ្ញំុ" & vbLf & "TextBox 2" & vbTab & "ក្សយ" & vbLf
 
     Public Sub New()

@@ -65,6 +65,14 @@ Public Class StandaloneTests
         Assert.Equal({"Wordsmith Lab: Already Finished Checking"}, shown)
     End Sub
 
+    <Fact> Public Sub ChangeAllAfterChangeLeavesTheChangedWordWhole()
+        ' គុត's first suggestion, គាត់, is one character longer.
+        Detect("គុតទៅ គុតមក")
+        Ui.Click(form, "btnChange")
+        Ui.Click(form, "BtnChangeAll")
+        Assert.Equal("គាត់ទៅ គាត់មក", Sentence.Text)
+    End Sub
+
     <Fact> Public Sub IgnoreOnceLeavesTheWordAndMovesOn()
         Detect(Wrong & "ទៅ" & Wrong)
         Ui.Click(form, "btnIgnoreOnce")

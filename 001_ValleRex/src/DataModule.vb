@@ -20,7 +20,7 @@ Public Module DataModule
         Dim dictionary As KhDictionary = If(DictState, KhDictionary.ChAndRoyal, KhDictionary.Chounnat)
         For Each cell As Excel.Range In getSheet().UsedRange
             Dim text As String = CStr(cell.Value)
-            If HasUnknownWord(detector, text, dictionary) Then items.Add(New WordAdd(text, cell.Address))
+            If text <> "" AndAlso HasUnknownWord(detector, text, dictionary) Then items.Add(New WordAdd(text, cell.Address))
         Next
         For Each shape As Excel.Shape In getSheet().Shapes
             Dim text As String = shape.TextFrame.Characters.Text

@@ -251,8 +251,7 @@ Public Class khSpellCheck
                     ' dif is computed once from the current selection and reused for every match,
                     ' since each match equals that selected word.
                     dif = tbReplaceWith.TextLength - rtbSentence.SelectedText.Length
-                    If index = 0 Then index = 1
-                    For i = index - 1 To falsewords.Length - 1
+                    For i = index To falsewords.Length - 1
                         If (StrComp(falsewords(i).word.Word, word) = 0) Then
                             rtbSentence.SelectionStart = falsewords(i).startRange
                             rtbSentence.SelectionLength = falsewords(i).word.Word.Length

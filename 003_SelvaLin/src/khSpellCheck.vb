@@ -390,8 +390,7 @@ StepExit:
 
                 If tbReplaceWith.Text = "" = False Then
                     diff = tbReplaceWith.TextLength - rtbSentence.SelectedText.Length
-                    If index = 0 Then index = 1
-                    For k = index - 1 To falsewords.Length - 1
+                    For k = index To falsewords.Length - 1
                         If falsewords(k).word.Word = word Then
                             rtbSentence.SelectionStart = falsewords(k).startRange
                             rtbSentence.SelectionLength = falsewords(k).word.Word.Length

@@ -345,8 +345,8 @@ Public Class khSpellCheck
     End Sub
 
     ''' <summary>
-    ''' Replaces the selected word and every later matching entry, starting one before index, with
-    ''' the replacement text. Each entry's stored word becomes the new text.
+    ''' Replaces the selected word and every later matching entry, starting at index, with the
+    ''' replacement text. Each entry's stored word becomes the new text.
     ''' </summary>
     Private Sub BtnChangeAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnChangeAll.Click
         'Change all selected words to be highlighted in the paragraph
@@ -357,12 +357,7 @@ Public Class khSpellCheck
                 If tbReplaceWith.Text <> "" Then
                     ' Computed once from the current selection and applied after each match.
                     Dim diff As Integer = Me.tbReplaceWith.TextLength - Me.rtbSentence.SelectedText.Length
-                    If index = 0 Then
-
-                        index = 1
-                    End If
-                    ' Starts at 0 when index was 0, and at index - 1 otherwise, as in Ignore All.
-                    For i As Integer = index - 1 To falsewords.Length - 1
+                    For i As Integer = index To falsewords.Length - 1
                         If StrComp(falsewords(i).word.Word, selectedword) = 0 Then
                             rtbSentence.SelectionStart = falsewords(i).startRange
                             rtbSentence.SelectionLength = falsewords(i).word.Word.Length

@@ -225,8 +225,7 @@ Public Class khSpellCheck
 
                     Dim checkLength As Integer = tbReplaceWith.TextLength - rtbSentence.SelectedText.Length
                     Dim i As Integer
-                    If index = 0 Then index = 1
-                    For i = index - 1 To falsewords.Length - 1
+                    For i = index To falsewords.Length - 1
                         If falsewords(i).word.Word = str Then
                             rtbSentence.SelectionStart = falsewords(i).startRange
                             rtbSentence.SelectionLength = falsewords(i).word.Word.Length

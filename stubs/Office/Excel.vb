@@ -88,11 +88,13 @@ Namespace Microsoft.Office.Interop.Excel
         End Function
 
         ''' <summary>
-        ''' The smallest block of cells that holds every cell of the file.
+        ''' The smallest block of cells that holds every cell of the file; $A$1 when it has none, as
+        ''' in Excel.
         ''' </summary>
         Public ReadOnly Property UsedRange As Range
             Get
                 Dim cells = keys.Where(Function(k) k.StartsWith("$")).Select(Function(k) Range(k)).ToList()
+                If cells.Count = 0 Then Return Range("$A$1")
                 Return New Range(Me, cells.Min(Function(c) c.Row), cells.Min(Function(c) c.Column), cells.Max(Function(c) c.Row), cells.Max(Function(c) c.Column))
             End Get
         End Property
