@@ -79,6 +79,16 @@ Public Class PowerPointTests
         Assert.Empty(Changed())
     End Sub
 
+    <Fact> Public Sub ChangeAllAndAutoCorrectKeepTheEarlierChoices()
+        IO.File.WriteAllLines(path, {"1" & vbTab & "TextBox 2" & vbTab & "គុតទៅ គុតមក", "2" & vbTab & "TextBox 2" & vbTab & "ខ្ញំុ គុត ខ្ញំុ", Lines(6)})
+        Start()
+        Ui.Click(form, "btnChange")
+        Ui.Click(form, "BtnChangeAll")
+        Ui.Click(form, "btnIgnoreAll")
+        Ui.Click(form, "BtnAutoCorrect")
+        Assert.Equal({"1" & vbTab & "TextBox 2" & vbTab & "គាត់ទៅ គាត់មក", "2" & vbTab & "TextBox 2" & vbTab & "ខ្ញំុ គាត់ ខ្ញំុ", Lines(6)}, IO.File.ReadAllLines(path))
+    End Sub
+
     <Fact> Public Sub APresentationWithNoUnknownWordClosesTheWindow()
         IO.File.WriteAllLines(path, Lines.Take(1))
         Assert.Equal({"Contoso Language Lab: The spelling check is completed for the entire presentation."}, Start())

@@ -96,6 +96,15 @@ Public Class StandaloneTests
         Assert.Equal({"Wordsmith Lab: Already Finished Autocorrection"}, shown)
     End Sub
 
+    <Fact> Public Sub AutoCorrectPassesIgnoredWordsAndEndsTheReview()
+        Detect(Wrong & " គុត " & Wrong)
+        Ui.Click(form, "btnIgnoreAll")
+        Ui.Click(form, "BtnAutoCorrect")
+        Assert.Equal(Wrong & " គាត់ " & Wrong, Sentence.Text)
+        Assert.Equal({"Wordsmith Lab: Already Finished Checking"}, Ui.Click(form, "btnChange"))
+        Assert.Equal(Wrong & " គាត់ " & Wrong, Sentence.Text)
+    End Sub
+
     <Fact> Public Sub PickingASuggestionFillsReplaceWith()
         Detect(Wrong)
         ReplaceWith.Clear()

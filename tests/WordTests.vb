@@ -63,9 +63,17 @@ Public Class WordTests
         Assert.Equal({"Northwind Language Group: Already Finished Autocorrection"}, Ui.Click(form, "BtnAutoCorrect"))
         Assert.Equal("ខ្ញុំទៅខ្ញុំ ", Sentence.Text)
         Ui.Click(form, "btnIgnoreOnce")
-        Ui.Click(form, "btnIgnoreOnce")
         Assert.Equal("ក្សយ", Sentence.Text)
         Assert.Equal("១២ ខ្ញុំទៅខ្ញុំ ក្សយ", FirstLine())
+    End Sub
+
+    <Fact> Public Sub AWordDeletedAtTheEndOfAParagraphLeadsToTheNextParagraph()
+        Start()
+        Ui.Click(form, "btnIgnoreAll")
+        Sentence.Clear()
+        Ui.Click(form, "btnIgnoreOnce")
+        Assert.Equal("ខ្ញំុ", Sentence.Text)
+        Assert.Equal("១២ ខ្ញំុទៅខ្ញំុ ", FirstLine())
     End Sub
 
     <Fact> Public Sub ResumeStartsAgainFromTheFirstParagraph()

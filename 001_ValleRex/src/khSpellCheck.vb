@@ -135,8 +135,8 @@ Public Class khSpellCheck
     End Sub
 
     ''' <summary>
-    ''' Replaces every word from index to the end with the first suggestion from the dictionary
-    ''' chosen by radioChounnat, whatever its state. Words with no suggestions are left as they are,
+    ''' Replaces every word from index to the end that is not yet handled with the first suggestion
+    ''' from the dictionary chosen by radioChounnat. Words with no suggestions are left as they are,
     ''' then the next item is loaded.
     ''' </summary>
     Private Sub BtnAutoCorrect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnAutoCorrect.Click
@@ -151,7 +151,7 @@ Public Class khSpellCheck
                     Else
                         dicts = getSuggestions(falsewords(i), PLCErrorWordDetector.KhDictionary.ChAndRoyal)
                     End If
-                    If Not dicts Is Nothing Then
+                    If Not dicts Is Nothing AndAlso Not falsewords(i).word.state Then
                         rtbSentence.SelectionStart = falsewords(i).startRange
                         rtbSentence.SelectionLength = falsewords(i).word.Word.Length
                         rtbSentence.Select()
@@ -284,9 +284,9 @@ Public Class khSpellCheck
     End Sub
     ''' <summary>
     ''' Skips entries marked True and then selects the next unmarked word in rtbSentence. The
-    ''' caller's index advances with it because index is ByRef. The function returns False only when
-    ''' falsewords is Nothing or index starts out of range. It returns True even when the skip runs
-    ''' off the end and nothing gets selected.
+    ''' caller's index advances with it because index is ByRef. The function returns False when
+    ''' falsewords is Nothing, index starts out of range or the skip runs off the end, and the
+    ''' callers then load the next item.
     ''' </summary>
     Private Function viewSuggestions(ByRef index As Integer, ByVal falsewords() As wordRange) As Boolean
         Try
@@ -317,7 +317,7 @@ Public Class khSpellCheck
                         tbReplaceWith.Text = ""
                     End If
                 End If
-                Return True
+                Return index < falsewords.Length
             Else
                 Return False
             End If

@@ -64,7 +64,7 @@ Public Class Connect
 				'assign an icon
 				.FaceId = 5
 				'assign the action
-				.OnAction = "!<MyCOMAddin.Connect>"
+				.OnAction = "!<KhmerUnicodeSpellchecker.Connect>"
 				
 				.Visible = True
 			End With

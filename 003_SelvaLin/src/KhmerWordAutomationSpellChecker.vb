@@ -171,7 +171,7 @@ Public Class KhmerWordAutomationSpellChecker
                         With WDoc.Paragraphs.Item(ParaIndex).Range.Words
                             ' Returns the paragraph's next word whose first character is a letter,
                             ' recording its bounds for the next replace.
-                            If Char.IsLetter(.Item(Index).Text(0)) And .Item(Index).Text.Length > 0 Then
+                            If Index <= .Count AndAlso .Item(Index).Text.Length > 0 AndAlso Char.IsLetter(.Item(Index).Text(0)) Then
                                 ReplaceText = .Item(Index).Text
                                 StartRange = .Item(Index).Start
                                 StopRange = .Item(Index).End
@@ -191,7 +191,7 @@ Public Class KhmerWordAutomationSpellChecker
                     Next
                 Else
                     ParaIndex += 1
-                    Index = 1
+                    Index = 0
                 End If
 
             Else

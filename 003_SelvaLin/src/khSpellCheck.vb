@@ -67,8 +67,9 @@ Partial Public Class khSpellCheck
                 Dim strTest As String
 
                 ' Fetches and segments chunks until one holds an unknown segment, or until
-                ' GetKhmerWord returns Nothing. DoEvents keeps the form responsive while a long
-                ' document is scanned.
+                ' GetKhmerWord returns Nothing. DoEvents keeps the form painted while a long
+                ' document is scanned; the form is disabled so that no click runs a handler meanwhile.
+                Me.Enabled = False
                 Do
                     Application.DoEvents()
                     strTest = wordChecker.GetKhmerWord()
@@ -95,6 +96,7 @@ Partial Public Class khSpellCheck
                     End If
                 Loop While IsNothing(strTest) = False
 StepExit:
+                Me.Enabled = True
 
                 ' The box is rebuilt by appending one segment at a time. With the selection at the
                 ' end, SelectionStart before each append is that segment's offset. For example, a
@@ -154,6 +156,7 @@ StepExit:
         Catch ex As Exception
             ' Rethrown with only the message, so callers see neither the original exception type
             ' nor its stack.
+            Me.Enabled = True
             Throw New Exception(ex.Message)
         End Try
     End Function
@@ -288,15 +291,15 @@ StepExit:
             If Not falsewords Is Nothing Then
                 Dim wordsuggestion() As KhmerWord
                 Dim k As Integer
-                ' Only misspellings from the current position onward are corrected. Entries with
-                ' no suggestion keep their text and their red color.
+                ' Only misspellings from the current position onward that are not yet handled are
+                ' corrected. Entries with no suggestion keep their text and their red color.
                 For k = index To falsewords.Length - 1
                     If DictState Then
                         wordsuggestion = Me.getSuggestions(falsewords(k), KhDictionary.TALRITECDict)
                     Else
                         wordsuggestion = Me.getSuggestions(falsewords(k), KhDictionary.Chuonnat)
                     End If
-                    If Not wordsuggestion Is Nothing Then
+                    If Not wordsuggestion Is Nothing AndAlso Not falsewords(k).word.state Then
                         rtbSentence.SelectionStart = falsewords(k).startRange
                         rtbSentence.SelectionLength = falsewords(k).word.Word.Length
                         rtbSentence.Select()
@@ -311,8 +314,9 @@ StepExit:
                     End If
                 Next k
                 MsgBox("Already Finished Autocorrection", MsgBoxStyle.Information, "Northwind Language Group")
-                ' AutoCorrect neither marks entries as handled nor moves index; the user continues
-                ' with Resume or closes the form.
+                ' index moves past the last entry, so the next Change or Ignore writes the chunk
+                ' back and moves on.
+                index = falsewords.Length
                 finishedParagraph = True
             Else
                 MsgBox("Please select Detect Error first", 64, "Northwind Language Group")
@@ -466,10 +470,9 @@ StepExit:
                         tbReplaceWith.Text = ""
                     End If
                 End If
-                ' Returns True whenever the starting index was in range, even if the skip loop ran
-                ' past the last entry. The next click's index check or empty result then calls
+                ' Returns False when the skip loop ran past the last entry, so the caller calls
                 ' Detect.
-                Return True
+                Return index < falsewords.Length
             Else
                 Return False
             End If

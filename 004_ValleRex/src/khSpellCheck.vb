@@ -231,8 +231,8 @@ Public Class khSpellCheck
     End Sub
 
     ''' <summary>
-    ''' Replaces every remaining unknown word, from index to the end, with its first suggestion and
-    ''' colors it blue. Words with no suggestions keep their text and color.
+    ''' Replaces every remaining unknown word not yet checked, from index to the end, with its first
+    ''' suggestion and colors it blue. Words with no suggestions keep their text and color.
     ''' </summary>
     Private Sub BtnAutoCorrect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnAutoCorrect.Click
         Try
@@ -248,7 +248,7 @@ Public Class khSpellCheck
                         suggestions = getSuggestions(falsewords(i), KhDictionary.chAndRoyal)
                     End If
 
-                    If Not suggestions Is Nothing Then
+                    If Not suggestions Is Nothing AndAlso falsewords(i).word.state = False Then
                         rtbSentence.SelectionStart = falsewords(i).startRange
                         rtbSentence.SelectionLength = falsewords(i).word.Word.Length
                         rtbSentence.Select()
@@ -268,7 +268,8 @@ Public Class khSpellCheck
                         rtbSentence.SelectedText = suggestions(0).word
                     End If
                 Next
-                ' The review is treated as finished even though index is not advanced.
+                ' index moves past the last entry, so the other buttons report the review finished.
+                index = falsewords.Length
                 MsgBox("Already Finished Autocorrection", MsgBoxStyle.OkOnly Or MsgBoxStyle.Information, "Wordsmith Lab")
                 Me.finishedParagraph = True
             Else

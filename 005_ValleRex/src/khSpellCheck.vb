@@ -116,8 +116,9 @@ Public Class khSpellCheck
     End Sub
 
     ''' <summary>
-    ''' Replaces every error from index onward with its first dictionary suggestion and leaves words
-    ''' without suggestions untouched. It always finishes by moving to the next shape.
+    ''' Replaces every error from index onward that is not yet handled with its first dictionary
+    ''' suggestion and leaves words without suggestions untouched. It always finishes by moving to
+    ''' the next shape.
     ''' </summary>
     Private Sub BtnAutoCorrect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnAutoCorrect.Click
         Try
@@ -130,7 +131,7 @@ Public Class khSpellCheck
                     Else
                         suggestions = getSuggestions(falsewords(i), PLCErrorWordDetector.KhDictionary.PLC)
                     End If
-                    If Not suggestions Is Nothing Then
+                    If Not suggestions Is Nothing AndAlso Not falsewords(i).word.state Then
                         rtbSentence.SelectionStart = falsewords(i).startRange
                         rtbSentence.SelectionLength = falsewords(i).word.Word.Length
                         rtbSentence.Select()
@@ -267,8 +268,8 @@ Public Class khSpellCheck
 
     ''' <summary>
     ''' index is ByRef, so the caller's position is moved past already-handled words. The function
-    ''' returns False only when the list is Nothing or index is out of range on entry, and callers
-    ''' treat that as the end of this shape.
+    ''' returns False when the list is Nothing or no unhandled word is left, and callers treat that
+    ''' as the end of this shape.
     ''' </summary>
     Private Function viewSuggestions(ByRef index As Integer, ByVal falsewords() As wordRange) As Boolean
         Try
@@ -301,9 +302,7 @@ Public Class khSpellCheck
                         tbReplaceWith.Text = ""
                     End If
                 End If
-                ' True is also returned when every remaining word was already handled; in that
-                ' case nothing is selected.
-                Return True
+                Return index < falsewords.Length
             End If
             Return False
         Catch ex As Exception
