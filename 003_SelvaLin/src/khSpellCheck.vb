@@ -174,7 +174,7 @@ StepExit:
             ' Split on carriage return only, so each field after the first can still begin with a
             ' line feed. The fifth field decides DictState, and a value of 1 selects the True
             ' dictionary.
-            strword = (reader.ReadToEnd().Split(Chr(13)))
+            strword = reader.ReadToEnd().Split(vbCr)
             If CDbl(strword(4)) = 1 Then
                 DictState = True
             Else
@@ -188,7 +188,7 @@ StepExit:
             MsgBox("File not Found: < " & _
                     IO.Directory.GetCurrentDirectory & _
                     "\Config file\Wordsetting.dat> is missing." & _
-                    vbNewLine & "Please check for the file again.", 48, "Northwind Language Group")
+                    vbNewLine & "Please check for the file again.", MsgBoxStyle.Exclamation, "Northwind Language Group")
             End
         End Try
     End Sub
@@ -241,7 +241,7 @@ StepExit:
                     Me.Detect()
                 End If
             Else
-                MsgBox("Please select Detect Error first", 64, "Northwind Language Group")
+                MsgBox("Please select Detect Error first", MsgBoxStyle.Information, "Northwind Language Group")
             End If
         Catch ex As Exception
             MsgBox(ex.Message & vbNewLine & "Exception Source : " & ex.Source, MsgBoxStyle.Critical, "Northwind Language Group")
@@ -278,7 +278,7 @@ StepExit:
                     Me.Detect()
                 End If
             Else
-                MsgBox("Please select Detect Error first", 64, "Northwind Language Group")
+                MsgBox("Please select Detect Error first", MsgBoxStyle.Information, "Northwind Language Group")
             End If
         Catch ex As Exception
             MsgBox(ex.Message & vbNewLine & "Exception Source : " & ex.Source, MsgBoxStyle.Critical, "Northwind Language Group")
@@ -319,7 +319,7 @@ StepExit:
                 index = falsewords.Length
                 finishedParagraph = True
             Else
-                MsgBox("Please select Detect Error first", 64, "Northwind Language Group")
+                MsgBox("Please select Detect Error first", MsgBoxStyle.Information, "Northwind Language Group")
             End If
         Catch ex As Exception
             MsgBox(ex.Message & vbNewLine & "Exception Source : " & ex.Source, MsgBoxStyle.Critical, "Northwind Language Group")
@@ -376,7 +376,7 @@ StepExit:
                     Me.Detect()
                 End If
             Else
-                MsgBox("Please select Detect Error first", 64, "Northwind Language Group")
+                MsgBox("Please select Detect Error first", MsgBoxStyle.Information, "Northwind Language Group")
             End If
         Catch ex As Exception
             MsgBox(ex.Message & vbNewLine & "Exception Source : " & ex.Source, MsgBoxStyle.Critical, "Northwind Language Group")
@@ -426,7 +426,7 @@ StepExit:
                     Me.Detect()
                 End If
             Else
-                MsgBox("Please select Detect Error first", 64, "Northwind Language Group")
+                MsgBox("Please select Detect Error first", MsgBoxStyle.Information, "Northwind Language Group")
             End If
         Catch ex As Exception
             MsgBox(ex.Message & vbNewLine & "Exception Source : " & ex.Source, MsgBoxStyle.Critical, "Northwind Language Group")

@@ -492,7 +492,7 @@ Public Class khSpellCheck
         Dim sr As StreamReader
         Try
             sr = File.OpenText("./Config file/PowerPointSetting.dat")
-            Dim s() As String = sr.ReadToEnd().Split(Chr(13))
+            Dim s() As String = sr.ReadToEnd().Split(vbCr)
             If CDbl(s(4)) = 1 Then
                 DictState = True
             Else
