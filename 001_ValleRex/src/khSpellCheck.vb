@@ -394,7 +394,7 @@ Public Class khSpellCheck
     ''' than from the radio buttons. It then rebuilds falsewords and the colored text from scratch.
     ''' </summary>
     Private Sub detecterror()
-        Dim space, j As Integer
+        Dim goodwordnumber, j As Integer
         Try
             falsewords = Nothing
             finishedParagraph = False
@@ -424,7 +424,7 @@ Public Class khSpellCheck
                     j = j + 1
                     rtbSentence.SelectedText = segwrd.Word
                 Else
-                    space = space + 1
+                    goodwordnumber = goodwordnumber + 1
                     ' Segments with no tag (Nothing or empty) are drawn black, and tagged ones
                     ' gray.
                     If StrComp(segwrd.tag, Nothing) = 0 Then rtbSentence.SelectionColor = Color.Black Else rtbSentence.SelectionColor = Color.Gray

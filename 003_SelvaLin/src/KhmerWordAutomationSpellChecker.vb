@@ -70,34 +70,34 @@ Public Class KhmerWordAutomationSpellChecker
             MsgBox(ex.Message, vbCritical + vbOKOnly, "Example Language Lab")
         End Try
     End Function
-    Public Function [Next](ByVal KhmerWord As Microsoft.Office.Interop.Word.Words) As String
+    Public Function [Next](ByVal KhmerWords As Microsoft.Office.Interop.Word.Words) As String
 
         Try
             ' Writes back the correction for the word returned last time, before Index moves on.
             Replace()
 
-            If Index < KhmerWord.Count Then
+            If Index < KhmerWords.Count Then
                 ' Words is one-based, so Index is raised before use; words starting with a
                 ' control-category character, such as paragraph marks, are passed over.
                 Index += 1
-                For j As Integer = Index To KhmerWord.Count - 1
-                    If Char.GetUnicodeCategory(KhmerWord.Item(j).Text(0)) = Globalization.UnicodeCategory.Control And Index < KhmerWord.Count Then
+                For j As Integer = Index To KhmerWords.Count - 1
+                    If Char.GetUnicodeCategory(KhmerWords.Item(j).Text(0)) = Globalization.UnicodeCategory.Control And Index < KhmerWords.Count Then
                         Index += 1
                     Else
                         Exit For
                     End If
                 Next
-                If Not IsNothing(KhmerWord.Item(Index).Text) Then
+                If Not IsNothing(KhmerWords.Item(Index).Text) Then
 
-                    ReplaceText = KhmerWord.Item(Index).Text
-                    StartRange = KhmerWord.Item(Index).Start
-                    StopRange = KhmerWord.Item(Index).End
-                    Return KhmerWord.Item(Index).Text
+                    ReplaceText = KhmerWords.Item(Index).Text
+                    StartRange = KhmerWords.Item(Index).Start
+                    StopRange = KhmerWords.Item(Index).End
+                    Return KhmerWords.Item(Index).Text
                 End If
             Else
                 ' Pinning Index at Count keeps later calls in this branch, so each one repeats the
                 ' completion message and returns Nothing.
-                Index = KhmerWord.Count
+                Index = KhmerWords.Count
                 MsgBox("The Khmer spelling check is complete.", vbOKOnly + vbInformation, "Example Language Lab")
                 Return Nothing
             End If
@@ -113,7 +113,7 @@ Public Class KhmerWordAutomationSpellChecker
         StartRange = -1
         StopRange = -1
     End Sub
-    Public Function replace() As String
+    Public Function Replace() As String
 
         Dim WordsObject
         Dim EndRange As Integer
@@ -183,7 +183,7 @@ Public Class KhmerWordAutomationSpellChecker
                                     ' Resetting Index and jumping to the label at the end of the
                                     ' While body restarts the search on the next paragraph.
                                     Index = 0
-                                    GoTo goto1
+                                    GoTo NextParagraph
                                 End If
                             End If
 
@@ -202,7 +202,7 @@ Public Class KhmerWordAutomationSpellChecker
             End If
             ' Paths that fall through here leave the loop, and the function returns Nothing.
             Exit While
-goto1:
+NextParagraph:
         End While
     End Function
 

@@ -76,7 +76,7 @@ Public Class khSpellCheck
     ''' offset, and then opens the first one for review. All later buttons depend on the falsewords
     ''' and index state set here.
     ''' </summary>
-    Private Sub bntDetectError_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDetectError.Click
+    Private Sub btnDetectError_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDetectError.Click
         Try
 
             ' Clears the previous run so that no stale offsets or suggestions outlive the text

@@ -24,14 +24,14 @@ Public Class WordAdd
     Private status As Boolean
 
     'constructor
-    Public Sub New(ByVal word As String, ByVal address As String, ByVal shapeobj As Object, ByVal slideobj As Object, Optional ByVal indexofsenetence As Integer = 1, Optional ByVal indexofrow As Integer = 1, Optional ByVal indexofcolumn As Integer = 1, Optional ByVal hasTable As Boolean = False)
+    Public Sub New(ByVal word As String, ByVal address As String, ByVal shapeobj As Object, ByVal slideobj As Object, Optional ByVal indexofsentence As Integer = 1, Optional ByVal indexofrow As Integer = 1, Optional ByVal indexofcolumn As Integer = 1, Optional ByVal hasTable As Boolean = False)
         ' Omitted optional arguments give index, row and column 1 and a false table flag, so
         ' New("x", a, s, sl) describes a non-table word at position 1.
         MyClass.word = word
         MyClass.add = address
         MyClass.shape = shapeobj
         MyClass.slide = slideobj
-        MyClass.index = indexofsenetence
+        MyClass.index = indexofsentence
         MyClass.indexrow = indexofrow
         MyClass.indexcolumn = indexofcolumn
         MyClass.status = hasTable

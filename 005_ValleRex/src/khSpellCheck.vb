@@ -429,7 +429,7 @@ Public Class khSpellCheck
     ''' </summary>
     Private Sub detectError()
         Try
-            Dim index As Integer
+            Dim goodwordnumber As Integer
             Dim i As Integer
             Dim segw As PLCErrorWordDetector.SegWord
             falsewords = Nothing
@@ -457,7 +457,7 @@ Public Class khSpellCheck
                     i += 1
                     rtbSentence.SelectedText = segw.Word
                 Else
-                    index += 1
+                    goodwordnumber += 1
                     If segw.tag = vbNullString Then
                         rtbSentence.SelectionColor = Color.Black
                     Else
@@ -516,17 +516,17 @@ Public Class khSpellCheck
             ' called with them.
             khmerworddetector = New PLCErrorWordDetector.ErrorWordDetector
             getDictType()
-            Dim ws As Collection = getDataFromPP(khmerworddetector, DictState)
-            If ws.Count > 0 Then
+            Dim items As Collection = getDataFromPP(khmerworddetector, DictState)
+            If items.Count > 0 Then
                 Dim w As WordAdd
                 ' Collection items are 1-based, so this is the first shape; it matches the
                 ' starting value of the counter in nextSlide.
-                w = CType(ws(1), WordAdd)
+                w = CType(items(1), WordAdd)
                 rtbSentence.Text = w.pWord
                 detectError()
                 w.pSlide.Select()
                 w.pShape.Select()
-                ws = Nothing
+                items = Nothing
             Else
                 MsgBox("The spelling check is completed for the entire presentation.", _
                              MsgBoxStyle.Information, "Contoso Language Lab")
