@@ -161,7 +161,7 @@ Public Class khSpellCheck
                         ' length. Example: a 5-character word replaced by a 7-character one moves
                         ' every later start by +2.
                         If dicts(0).word.Length <> rtbSentence.SelectedText.Length Then
-                            moveStartPosition((i + 1), falsewords, dicts(0).word.Length - rtbSentence.SelectedText.Length)
+                            moveStartPosition(i + 1, falsewords, dicts(0).word.Length - rtbSentence.SelectedText.Length)
                         End If
                         rtbSentence.SelectedText = dicts(0).word
                     End If

@@ -90,9 +90,6 @@ Public Class Connect
 		applicationObject = application
 		addInInstance = addInInst
 		
-		applicationObject = application
-		addInInstance = addInInst
-		
 		' At startup the host calls OnStartupComplete itself after loading. When the add-in is
 		' connected later, that call never comes, so it is made here to create the button.
 		If Not connectMode = ext_ConnectMode.ext_cm_Startup Then

@@ -61,10 +61,8 @@ Public Class KhmerWordAutomationSpellChecker
     Public Function KhmerSelection() As String
 
         Try
-            Dim KhmerWord As String
             WSelection = WApp.Selection
-            KhmerWord = [Next](WSelection.Words)
-            Return KhmerWord
+            Return [Next](WSelection.Words)
 
         Catch ex As Exception
             MsgBox(ex.Message, vbCritical + vbOKOnly, "Example Language Lab")

@@ -521,7 +521,7 @@ Public Class khSpellCheck
                 Dim w As WordAdd
                 ' Collection items are 1-based, so this is the first shape; it matches the
                 ' starting value of the counter in nextSlide.
-                w = CType(items(1), WordAdd)
+                w = items(1)
                 rtbSentence.Text = w.pWord
                 detectError()
                 w.pSlide.Select()
